@@ -1,0 +1,13 @@
+namespace org.talbetec.simplesock
+{
+internal class SimpleMessage
+{
+	public SimpleMessage(int messageId)
+	{
+		
+	}
+	
+	
+}
+
+}
