@@ -27,6 +27,7 @@ Public Class Client3ChannelContainer
         newCh.Height = Client3ChannelContainer.CONTROL_HEIGHT_CONST
         newCh.Top = _channels.Count * Client3ChannelContainer.CONTROL_HEIGHT_CONST
         newCh.Visible = True
+        newCh.BorderStyle = _MyBorderStyle
         AddHandler newCh.onChannelClicked, AddressOf ChannelClicked
         _channels.Add(newCh)
         ' Widths are recomputed after every add because a new row can make the vertical scroll bar

@@ -30,6 +30,11 @@ Public Class client3ChannelListObject
         Else
             channellock.BackgroundImage = _ParentControl.ChannelIcons.Images(1)
         End If
+        ' The container invokes this callback repeatedly to slide the row up one pixel at a time.
+        OnTopUpdateCallback = AddressOf SetTop
+    End Sub
+    Private Sub SetTop()
+        Top -= 1
     End Sub
     Public Sub SetOnlineCount(ByVal cnt As Integer)
         ' A count of 5 shows "5 Users".
