@@ -32,10 +32,15 @@ public static class Dispatcher {
 		}
 	}
 
+	// The socket threads abort each other when a connection ends; a finally block is not
+	// interrupted by Thread.Abort, so an abort never leaves the queue half changed.
 	public static void invoke(Action call) {
-		lock (calls) {
-			calls.Enqueue(call);
-			Monitor.Pulse(calls);
+		try {
+		} finally {
+			lock (calls) {
+				calls.Enqueue(call);
+				Monitor.Pulse(calls);
+			}
 		}
 	}
 
