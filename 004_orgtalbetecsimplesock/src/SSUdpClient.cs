@@ -33,9 +33,9 @@ public class SSUdpClient {
 
 	public void stop() {
 		if (socket != null) {
+			listening = false;
 			socket.Close();
 			socket = new Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.Udp);
-			listening = false;
 		}
 	}
 
@@ -105,7 +105,9 @@ public class SSUdpClient {
 			throwError(SS_ERROR.SSE_ReceiveFailed, "Receiving data failes: " + e.Message);
 		}
 		
-		// Enter listening mode again
+		// Enter listening mode again, unless stop() closed the socket
+		if (!listening)
+			return;
 		EndPoint senderPoint = new IPEndPoint(IPAddress.Any, 0);
 		socket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref senderPoint, dataReceived, senderPoint);
 	}

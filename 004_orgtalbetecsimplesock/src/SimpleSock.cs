@@ -118,12 +118,9 @@ public class SSClient {
 			if (sslconnection) {
 				Sl = new SslStream(client.GetStream(), false, new RemoteCertificateValidationCallback(VerifyClientCertificate));
 				System.Reflection.Assembly execAssembly = System.Reflection.Assembly.GetExecutingAssembly();
-				String exec_path_name = execAssembly.Location;
+				String exec_path_name = Path.GetDirectoryName(execAssembly.Location);
 				
-				int last_slash = exec_path_name.LastIndexOf('\\');
-				exec_path_name = exec_path_name.Substring(0, last_slash);
-				
-				var cert = new System.Security.Cryptography.X509Certificates.X509Certificate2(exec_path_name + "\\sskey.pfx", "<pfx-password>");
+				var cert = new System.Security.Cryptography.X509Certificates.X509Certificate2(Path.Combine(exec_path_name, "sskey.pfx"), "<pfx-password>");
 				
 				Sl.AuthenticateAsServer(cert, false, System.Security.Authentication.SslProtocols.Tls, true);
 			}
@@ -159,6 +156,17 @@ public class SSClient {
 		}
 
 		if (client.Connected) {
+			if (sslconnection) {
+				try {
+					Sl = new SslStream(client.GetStream(), false, new RemoteCertificateValidationCallback(VerifyClientCertificate));
+					Sl.AuthenticateAsClient(host);
+				} catch (Exception e) {
+					client.Close();
+					throwError(SS_ERROR.SSE_ConnectionFailed, e.Message);
+					setState(CONNECT_STATE.CS_Disconnected);
+					return;
+				}
+			}
 			setState(CONNECT_STATE.CS_Connected);
 			Dispatcher.invoke(delegate() {
 				if (onConnected != null)

@@ -105,8 +105,8 @@ public class SSServer {
 
 	public void stopListening() {
 		if ((state == SSS_State.SSS_Listening) && (listener != null)) {
-			listener.Stop();
 			state = SSS_State.SSS_NotListening;
+			listener.Stop();
 			Dispatcher.invoke(
 				delegate() {
 					if (onStoppedListening != null)

@@ -18,7 +18,7 @@ public class DispatcherTests {
 		client.onConnected += s => events.Add("connected " + Thread.CurrentThread.ManagedThreadId);
 		client.connect("127.0.0.1", port, false);
 
-		string first = Net.Next(events), second = Net.Next(events), third = Net.Next(events);
+		string first = Net.Until(events, ""), second = Net.Until(events, ""), third = Net.Until(events, "");
 		string thread = first.Split(' ')[1];
 		Assert.Equal("CS_Connecting " + thread, first);
 		Assert.Equal("CS_Connected " + thread, second);

@@ -1,0 +1,12 @@
+using System.Threading;
+
+/** The scenarios that Net.RunsToTheEnd runs in a program of their own. */
+static class Program {
+	static void Main(string[] args) {
+		if (args[0] == "server")
+			new TcpTests().StopServerWithPendingAccepts();
+		else
+			new UdpTests().StopClientsWithPendingReceives();
+		Thread.Sleep(500);
+	}
+}

@@ -1,0 +1,79 @@
+using System;
+using System.Collections.Concurrent;
+using System.IO;
+using System.Text;
+using org.talbetec.simplesock;
+using Xunit;
+
+public class TlsTests {
+	private readonly BlockingCollection<string> events = new BlockingCollection<string>();
+	private readonly SSServer server = new SSServer();
+	private readonly int port = Net.FreePort();
+	private SSClient served;
+
+	public TlsTests() {
+		SSClient.InitDispatcher();
+		server.onIncomingConnection += (s, tcp) => {
+			served = new SSClient(true);
+			served.onDataReceived += (c, data) => events.Add("served got " + Encoding.ASCII.GetString(data));
+			try {
+				served.accept(tcp);
+				events.Add("accepted");
+			} catch (Exception e) {
+				events.Add("accept failed " + e.Message);
+			}
+		};
+		server.listen(port);
+		Serve(trusted);
+	}
+
+	/** Trusted before any TLS connection is made: Mono reads the trust store once. */
+	private static readonly string trusted = Certificate(true);
+
+	/** Makes a self-signed certificate for CN=localhost and returns its sskey.pfx. */
+	private static string Certificate(bool trust) {
+		string name = Guid.NewGuid().ToString(), folder = Path.Combine(Path.GetTempPath(), name);
+		Directory.CreateDirectory(folder);
+		// A subject of its own, so that the trust store never holds another certificate of that name
+		Net.Run("openssl", "req -x509 -newkey rsa:2048 -nodes -days 2 -subj /CN=localhost/O=" + name + " -keyout key.pem -out cert.pem", folder);
+		Net.Run("openssl", "pkcs12 -export -in cert.pem -inkey key.pem -out sskey.pfx -passout pass:<pfx-password> -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1", folder);
+		if (trust)
+			Net.Run("cert-sync", "--user cert.pem", folder);
+		return Path.Combine(folder, "sskey.pfx");
+	}
+
+	/** Puts the certificate where accept reads it, beside the library. */
+	private static void Serve(string pfx) {
+		File.Copy(pfx, Path.Combine(Path.GetDirectoryName(typeof(SSClient).Assembly.Location), "sskey.pfx"), true);
+	}
+
+	private SSClient Connect() {
+		var client = new SSClient(true);
+		client.onConnected += c => events.Add("connected");
+		client.onDataReceived += (c, data) => events.Add("client got " + Encoding.ASCII.GetString(data));
+		client.onError += (c, code, message) => events.Add("client " + code);
+		client.connect("localhost", port, false);
+		return client;
+	}
+
+	[Fact]
+	public void SslAcceptAndConnectTalkBothWays() {
+		var client = Connect();
+		Net.Until(events, "connected", "accepted");
+		client.send(Encoding.ASCII.GetBytes("secret"));
+		Assert.Equal("served got secret", Net.Until(events, "served got"));
+		served.send(Encoding.ASCII.GetBytes("answer"));
+		Assert.Equal("client got answer", Net.Until(events, "client got"));
+		client.disconnect();
+		server.stopListening();
+	}
+
+	[Fact]
+	public void SslConnectRefusesAServerCertificateThatIsNotTrusted() {
+		Serve(Certificate(false));
+		var client = Connect();
+		Net.Until(events, "client SSE_ConnectionFailed", "accept failed");
+		Assert.Equal(CONNECT_STATE.CS_Disconnected, client.getConnectionState());
+		server.stopListening();
+	}
+}
