@@ -86,7 +86,7 @@ public class TcpTests {
 		Net.RunsToTheEnd("server");
 	}
 
-	public void StopServerWithPendingAccepts() {
+	internal void StopServerWithPendingAccepts() {
 		for (int i = 0; i < 5; i++) {
 			server.listen(port);
 			var client = Connect();

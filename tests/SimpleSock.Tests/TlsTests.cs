@@ -27,11 +27,11 @@ public class TlsTests {
 		Serve(trusted);
 	}
 
-	/** Trusted before any TLS connection is made: Mono reads the trust store once. */
-	private static readonly string trusted = Certificate(true);
+	/** Made and trusted once; each test starts by serving it. */
+	private static readonly byte[] trusted = Certificate(true);
 
 	/** Makes a self-signed certificate for CN=localhost and returns its sskey.pfx. */
-	private static string Certificate(bool trust) {
+	private static byte[] Certificate(bool trust) {
 		string name = Guid.NewGuid().ToString(), folder = Path.Combine(Path.GetTempPath(), name);
 		Directory.CreateDirectory(folder);
 		// A subject of its own, so that the trust store never holds another certificate of that name
@@ -39,12 +39,14 @@ public class TlsTests {
 		Net.Run("openssl", "pkcs12 -export -in cert.pem -inkey key.pem -out sskey.pfx -passout pass:<pfx-password> -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1", folder);
 		if (trust)
 			Net.Run("cert-sync", "--user cert.pem", folder);
-		return Path.Combine(folder, "sskey.pfx");
+		byte[] pfx = File.ReadAllBytes(Path.Combine(folder, "sskey.pfx"));
+		Directory.Delete(folder, true);
+		return pfx;
 	}
 
 	/** Puts the certificate where accept reads it, beside the library. */
-	private static void Serve(string pfx) {
-		File.Copy(pfx, Path.Combine(Path.GetDirectoryName(typeof(SSClient).Assembly.Location), "sskey.pfx"), true);
+	private static void Serve(byte[] pfx) {
+		File.WriteAllBytes(Path.Combine(Path.GetDirectoryName(typeof(SSClient).Assembly.Location), "sskey.pfx"), pfx);
 	}
 
 	private SSClient Connect() {

@@ -35,7 +35,7 @@ public class UdpTests {
 		Net.RunsToTheEnd("udp");
 	}
 
-	public void StopClientsWithPendingReceives() {
+	internal void StopClientsWithPendingReceives() {
 		SSUdpClient a = Client("a"), b = Client("b");
 		for (int i = 0; i < 10; i++) {
 			a.startListening();
