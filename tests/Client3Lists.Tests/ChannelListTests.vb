@@ -1,8 +1,13 @@
 Imports Client3ChannelList
 
 Public Class ChannelListTests
+    Implements IDisposable
     Private ReadOnly list As New Client3ChannelContainer()
     Private ReadOnly form As Form = Host(list)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Dispose()
+    End Sub
 
     Private Function Row(ByVal name As String) As client3ChannelListObject
         Return list.Controls.OfType(Of client3ChannelListObject)().First(Function(r) r.ChannelName = name)
@@ -19,7 +24,6 @@ Public Class ChannelListTests
         Assert.Equal(10, Shown(Row("Clan").Controls("channellock").BackgroundImage))
         Assert.Equal(0, Row("Lobby").Top)
         Assert.Equal(37, Row("Clan").Top)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -27,7 +31,6 @@ Public Class ChannelListTests
         list.AddChannel("Lobby", False)
         list.SetMemberCount("Lobby", 5)
         Assert.Equal("5 Users", Row("Lobby").Controls("lbl_UserCount").Text)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -42,7 +45,6 @@ Public Class ChannelListTests
         Pump(2000)
         Assert.Equal(0, Row("A").Top)
         Assert.Equal(37, Row("C").Top)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -55,7 +57,6 @@ Public Class ChannelListTests
         Assert.True(rows(1).Visible)
         Pump(1500)
         Assert.Equal(0, rows(1).Top)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -66,7 +67,6 @@ Public Class ChannelListTests
         Raise(Row("Lobby"), "OnDoubleClick", EventArgs.Empty)
         Raise(Row("Lobby").Controls("lblChanName"), "OnMouseDoubleClick", Mouse(MouseButtons.Left, 2))
         Assert.Equal({"Lobby", "Lobby"}, clicked)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -74,6 +74,5 @@ Public Class ChannelListTests
         list.ElementBorderStyle = BorderStyle.FixedSingle
         list.AddChannel("Lobby", False)
         Assert.Equal(BorderStyle.FixedSingle, Row("Lobby").BorderStyle)
-        form.Dispose()
     End Sub
 End Class

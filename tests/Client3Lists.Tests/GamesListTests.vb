@@ -1,9 +1,14 @@
 Imports Client3GamesList
 
 Public Class GamesListTests
+    Implements IDisposable
     Private Const ADMIN As Integer = 0, MEMBER As Integer = 1, ALERT As Integer = 2, DESERT As Integer = 3
     Private ReadOnly list As New ctlGamesList()
     Private ReadOnly form As Form = Host(list)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Dispose()
+    End Sub
 
     Public Sub New()
         Dim art As ImageList = Images("admin", "member", "useralert", "desert")
@@ -28,7 +33,6 @@ Public Class GamesListTests
         Assert.Equal("The Beginning", Tile(1).Controls("lbl_MappackName").Text)
         Assert.Equal(0, Tile(1).Top)
         Assert.Equal(73, Tile(2).Top)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -40,7 +44,6 @@ Public Class GamesListTests
                 Assert.Equal(number <= expected, Seat(100 + size, number).Visible)
             Next
         Next
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -56,7 +59,6 @@ Public Class GamesListTests
         Assert.Equal({"1:1"}, clicks)
         list.RemoveGameSeat(1, 1)
         Assert.Null(Seat(1, 2).BackgroundImage)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -70,7 +72,6 @@ Public Class GamesListTests
         Assert.Null(Seat(1, 3).Image)
         list.UpdateSeatAlert(1, 3, 2)
         Assert.Null(Seat(1, 3).Image)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -91,7 +92,6 @@ Public Class GamesListTests
         Tile(7).SetPing(0, 42)
         Tile(7).SetPing(1, 99)
         Assert.Equal("42", Tile(7).Controls("lblHostPing").Text)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -105,6 +105,5 @@ Public Class GamesListTests
         Pump(2000)
         Assert.Equal(0, Tile(1).Top)
         Assert.Equal(73, Tile(3).Top)
-        form.Dispose()
     End Sub
 End Class

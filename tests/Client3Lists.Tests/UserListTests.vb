@@ -1,9 +1,14 @@
 Imports Client3UserList
 
 Public Class UserListTests
+    Implements IDisposable
     Private Const ONLINE As Integer = 11, AWAY As Integer = 12, GAMING As Integer = 10
     Private ReadOnly list As New Client3UserlistContainer()
     Private ReadOnly form As Form = Host(list)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Dispose()
+    End Sub
 
     Public Sub New()
         Recolour(list, "StatusList")
@@ -36,7 +41,6 @@ Public Class UserListTests
         Assert.Equal(ONLINE, StatusIcon("ann"))
         Assert.Equal(37, Row("bob").Top)
         Assert.Equal(BorderStyle.Fixed3D, Row("bob").BorderStyle)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -50,7 +54,6 @@ Public Class UserListTests
         Assert.Equal(AWAY, StatusIcon("ann"))
         list.SetUserStatus("ann", "")
         Assert.Equal("Online", Status("ann"))
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -63,7 +66,6 @@ Public Class UserListTests
         list.SetUserGaming("ann", False, DateTime.Now)
         Assert.Equal("Busy", Status("ann"))
         Assert.Equal(AWAY, StatusIcon("ann"))
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -77,7 +79,6 @@ Public Class UserListTests
         Pump(2000)
         Assert.Equal(0, Row("a").Top)
         Assert.Equal(37, Row("c").Top)
-        form.Dispose()
     End Sub
 
     <Fact>
@@ -92,6 +93,5 @@ Public Class UserListTests
         Raise(Row("bob").Controls("PB_UserRank"), "OnMouseDown", Mouse(MouseButtons.Right, 1))
         Raise(Row("ann").Controls("lblUserName"), "OnDoubleClick", EventArgs.Empty)
         Assert.Equal({"click bob 37", "click bob 37", "double ann"}, seen)
-        form.Dispose()
     End Sub
 End Class
