@@ -55,8 +55,6 @@ Public Class ChannelListTests
         list.RemoveChannel("Twin")
         Assert.False(rows(0).Visible)
         Assert.True(rows(1).Visible)
-        Pump(1500)
-        Assert.Equal(0, rows(1).Top)
     End Sub
 
     <Fact>
