@@ -212,7 +212,7 @@ public class SSClient {
 					}
 				}
 			}
-		} catch (SocketException e) {
+		} catch (Exception e) when (e is SocketException || e is IOException || e is AggregateException) {
 			throwError(SS_ERROR.SSE_SendingWhileNotConnected, e.Message);
 		} catch (ThreadAbortException) {
 
@@ -276,7 +276,7 @@ public class SSClient {
 						disconnected = true;
 						break;
 					}
-                } catch (SocketException) {
+                } catch (Exception e) when (e is SocketException || e is IOException || e is AggregateException) {
 					disconnected = true;
 					break;
 				}

@@ -5,6 +5,8 @@ static class Program {
 	static void Main(string[] args) {
 		if (args[0] == "server")
 			new TcpTests().StopServerWithPendingAccepts();
+		else if (args[0] == "tls")
+			new TlsTests().CloseConnectionsFromEitherSide();
 		else
 			new UdpTests().StopClientsWithPendingReceives();
 		Thread.Sleep(500);

@@ -78,4 +78,22 @@ public class TlsTests {
 		Assert.Equal(CONNECT_STATE.CS_Disconnected, client.getConnectionState());
 		server.stopListening();
 	}
+
+	[Fact]
+	public void ClosingSslConnectionsFromEitherSideLeavesTheProgramRunning() {
+		Net.RunsToTheEnd("tls");
+	}
+
+	internal void CloseConnectionsFromEitherSide() {
+		for (int i = 0; i < 6; i++) {
+			var client = Connect();
+			Net.Until(events, "connected", "accepted");
+			client.send(Encoding.ASCII.GetBytes("ping"));
+			Net.Until(events, "served got ping");
+			served.send(Encoding.ASCII.GetBytes("pong"));
+			Net.Until(events, "client got pong");
+			(i % 2 == 0 ? client : served).disconnect();
+		}
+		server.stopListening();
+	}
 }
