@@ -13,17 +13,21 @@ Module ListsExample
         ranks.Images.Add("admin", Square(Color.Gold))
         ranks.Images.Add("useralert", Square(Color.Red))
 
-        Dim channels As New Client3ChannelContainer With {.Location = New Point(5, 5), .Height = 380}
-        Dim users As New Client3UserlistContainer With {.Location = New Point(165, 5), .Height = 380, .MyImageList = ranks}
-        Dim games As New ctlGamesList With {.Location = New Point(325, 5), .Height = 380, .MyImageList = ranks}
+        Dim channels As New Client3ChannelContainer With {.Height = 380}
+        Dim users As New Client3UserlistContainer With {.Height = 380, .MyImageList = ranks}
+        Dim games As New ctlGamesList With {.Height = 380, .MyImageList = ranks}
         AddHandler channels.ChannelEntryClicked, Sub(name) Console.WriteLine("Channel double-clicked: " & name)
         AddHandler users.UserEntryClicked, Sub(name, at) Console.WriteLine("User right-clicked: " & name & " at " & at.ToString())
         AddHandler users.UserEntryDoubleClicked, Sub(name) Console.WriteLine("User double-clicked: " & name)
         AddHandler games.onHutSeatClicked, Sub(game, seat) Console.WriteLine("Game " & game & ", seat " & seat & " clicked")
         AddHandler games.GameOptionsButtonClicked, Sub(game) Console.WriteLine("Game " & game & " options clicked")
 
-        Dim form As New Form With {.Text = "Lobby lists", .ClientSize = New Size(510, 390)}
-        form.Controls.AddRange({channels, users, games})
+        ' The lists scale themselves to the font, so a flow panel sets them side by side at whatever width
+        ' they come out, and the form grows to show them whole.
+        Dim lists As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False}
+        lists.Controls.AddRange({channels, users, games})
+        Dim form As New Form With {.Text = "Lobby lists", .AutoSize = True}
+        form.Controls.Add(lists)
         AddHandler form.Shown, Sub()
                                    channels.AddChannel("Lobby", False)
                                    channels.AddChannel("Clan war", True)
