@@ -55,7 +55,7 @@ public class SSUdpClient {
 
 			EndPoint senderPoint = new IPEndPoint(IPAddress.Any, 0);
 
-			socket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref senderPoint, dataReceived, senderPoint);
+			socket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref senderPoint, dataReceived, socket);
 			
 			listenPort = ((IPEndPoint)socket.LocalEndPoint).Port;
 			
@@ -87,6 +87,8 @@ public class SSUdpClient {
 	}
 
 	private void dataReceived(IAsyncResult result) {
+		// The socket this receive was begun on: stop() may have put a new one in the field since
+		Socket socket = (Socket)result.AsyncState;
 		try {
 			EndPoint sender = new IPEndPoint(IPAddress.Any, 0);
 			int bytesread = socket.EndReceiveFrom(result, ref sender);
@@ -109,7 +111,11 @@ public class SSUdpClient {
 		if (!listening)
 			return;
 		EndPoint senderPoint = new IPEndPoint(IPAddress.Any, 0);
-		socket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref senderPoint, dataReceived, senderPoint);
+		try {
+			socket.BeginReceiveFrom(buffer, 0, buffer.Length, SocketFlags.None, ref senderPoint, dataReceived, socket);
+		} catch (ObjectDisposedException) {
+			// stop() closed it meanwhile
+		}
 	}
 
 

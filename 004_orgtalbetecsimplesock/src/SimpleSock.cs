@@ -122,7 +122,7 @@ public class SSClient {
 				
 				var cert = new System.Security.Cryptography.X509Certificates.X509Certificate2(Path.Combine(exec_path_name, "sskey.pfx"), "<pfx-password>");
 				
-				Sl.AuthenticateAsServer(cert, false, System.Security.Authentication.SslProtocols.Tls, true);
+				Sl.AuthenticateAsServer(cert, false, System.Security.Authentication.SslProtocols.Tls12, true);
 			}
 			setState(CONNECT_STATE.CS_Connected);
 			beginSendingAndReceiving();
@@ -200,7 +200,9 @@ public class SSClient {
 				
 				Thread.Sleep(1);
 				while (sendqueue.Count > 0) {
-					byte[] data = sendqueue.Dequeue();
+					byte[] data;
+					lock (sendqueue)
+						data = sendqueue.Dequeue();
 
 					if (data != null) {
 						if (!sslconnection) {
@@ -219,7 +221,8 @@ public class SSClient {
 		}
 
 
-		if (receiveThread.IsAlive)
+		// Where the state changed, the receive thread or disconnect() is ending the connection and reports it
+		if (receiveThread.IsAlive && state == CONNECT_STATE.CS_Connected)
 			receiveThread.Abort();
 
 		setState(CONNECT_STATE.CS_Disconnected);
@@ -290,17 +293,22 @@ public class SSClient {
 					client.Client.Disconnect(true);
 			} catch (SocketException) {
 			}
+		} else {
+			client.Close();
 		}
 
 		try {
 			if (sendThread.IsAlive)
 				sendThread.Abort();
 
-			setState(CONNECT_STATE.CS_Disconnected);
-			Dispatcher.invoke(delegate() {
-				if (onClosed != null)
-					onClosed(this);
-			});
+			// disconnect() has reported its own close
+			if (state != CONNECT_STATE.CS_Disconnected) {
+				setState(CONNECT_STATE.CS_Disconnected);
+				Dispatcher.invoke(delegate() {
+					if (onClosed != null)
+						onClosed(this);
+				});
+			}
 		} catch (Exception) {
 			
 		}
@@ -327,7 +335,8 @@ public class SSClient {
 				break;
 
 			case CONNECT_STATE.CS_Connected:
-
+				// Set before the shutdown wakes the receive thread, so that it leaves the report to this call
+				setState(CONNECT_STATE.CS_Disconnected);
 				try {
 					if (client.Client.Connected)
 						client.Client.Shutdown(SocketShutdown.Both);
@@ -339,7 +348,7 @@ public class SSClient {
 
 		if (onClosed != null)
 			onClosed(this);
-		state = CONNECT_STATE.CS_Disconnected;
+		setState(CONNECT_STATE.CS_Disconnected);
 	}
 
 	public void send(byte[] b) {
@@ -353,7 +362,8 @@ public class SSClient {
 		}
 		
 		if (b != null) {
-			sendqueue.Enqueue(b);
+			lock (sendqueue)
+				sendqueue.Enqueue(b);
 		}
 	}
 

@@ -56,7 +56,7 @@ public class SSServer {
 			listener.Start();
 			state = SSS_State.SSS_Listening;
 
-			beginListening();
+			beginListening(listener);
 		} catch (Exception e) {
 			Dispatcher.invoke(
 				delegate() {
@@ -81,26 +81,33 @@ public class SSServer {
 			if (state == SSS_State.SSS_NotListening)
 				return;
 				
-			beginListening();
+			beginListening(listener);
 			
 			return;
 		}
 
 		Console.WriteLine("Client connected completed");
 
-		beginListening();
+		beginListening(listener);
 		
 		Dispatcher.invoke(
 			delegate() {
 				if (onIncomingConnection != null)
 					onIncomingConnection(this, client);
+				else
+					client.Close();
 			}
 		);
 	}
 
 
-	private void beginListening() {
-		listener.BeginAcceptTcpClient(new AsyncCallback(DoAcceptTcpClientCallback), listener);
+	// A callback goes on accepting on its own listener, which listen() may have replaced since
+	private void beginListening(TcpListener listener) {
+		try {
+			listener.BeginAcceptTcpClient(new AsyncCallback(DoAcceptTcpClientCallback), listener);
+		} catch (Exception) when (state == SSS_State.SSS_NotListening || listener != this.listener) {
+			// stopListening stopped it after its last accept completed
+		}
 	}
 
 	public void stopListening() {

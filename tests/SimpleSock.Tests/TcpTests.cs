@@ -16,6 +16,7 @@ public class TcpTests {
 		server.onIncomingConnection += (s, tcp) => {
 			served = new SSClient(false);
 			served.onDataReceived += (c, data) => events.Add("served got " + Encoding.ASCII.GetString(data));
+			served.onClosed += c => events.Add("served closed");
 			served.accept(tcp);
 			events.Add("accepted");
 		};
@@ -27,6 +28,7 @@ public class TcpTests {
 		client.onStringData += (c, text) => events.Add("client got " + text);
 		client.onClosed += c => events.Add("client closed");
 		client.onError += (c, code, message) => events.Add(code + " " + message);
+		client.onStateChange += (c, state) => events.Add("client " + state);
 		client.connect("127.0.0.1", port, false);
 		return client;
 	}
@@ -50,6 +52,41 @@ public class TcpTests {
 		Until("client closed");
 		server.stopListening();
 		Until("stopped");
+	}
+
+	[Fact]
+	public void DisconnectReportsOneCloseAndTheStateAndTheServedSideCloses() {
+		server.listen(port);
+		for (int i = 0; i < 20; i++) {
+			var client = Connect();
+			Until("connected", "accepted");
+			client.disconnect();
+			Until("client closed", "client CS_Disconnected", "served closed");
+			string item;
+			while (events.TryTake(out item, 100))
+				Assert.NotEqual("client closed", item);
+		}
+		server.stopListening();
+	}
+
+	[Fact]
+	public void ManySendsArriveWholeAndInOrder() {
+		server.listen(port);
+		var client = Connect();
+		Until("connected", "accepted");
+		var got = new StringBuilder();
+		var sent = new StringBuilder();
+		served.onDataReceived += (c, data) => { lock (got) got.Append(Encoding.ASCII.GetString(data)); };
+		for (int i = 0; i < 20000; i++) {
+			client.send(i + ";");
+			sent.Append(i + ";");
+		}
+		for (int wait = 0; wait < 100 && got.Length < sent.Length; wait++)
+			System.Threading.Thread.Sleep(100);
+		lock (got)
+			Assert.Equal(sent.ToString(), got.ToString());
+		client.disconnect();
+		server.stopListening();
 	}
 
 	[Fact]
@@ -99,5 +136,13 @@ public class TcpTests {
 		Connect();
 		Until("accepted");
 		server.stopListening();
+		Until("stopped");
+		// Stopped as an accept completes; a port of its own each time, as the accepted connections stay
+		for (int i = 0; i < 50; i++) {
+			int free = Net.FreePort();
+			server.listen(free);
+			new System.Net.Sockets.TcpClient("127.0.0.1", free);
+			server.stopListening();
+		}
 	}
 }

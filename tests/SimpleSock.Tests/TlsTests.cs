@@ -71,6 +71,16 @@ public class TlsTests {
 	}
 
 	[Fact]
+	public void SslAcceptTakesAClientThatOffersOnlyTls12() {
+		var tcp = new System.Net.Sockets.TcpClient("127.0.0.1", port);
+		var tls = new System.Net.Security.SslStream(tcp.GetStream());
+		tls.AuthenticateAsClient("localhost", null, System.Security.Authentication.SslProtocols.Tls12, false);
+		Net.Until(events, "accepted");
+		tcp.Close();
+		server.stopListening();
+	}
+
+	[Fact]
 	public void SslConnectRefusesAServerCertificateThatIsNotTrusted() {
 		Serve(Certificate(false));
 		var client = Connect();

@@ -47,5 +47,14 @@ public class UdpTests {
 			a.stop();
 			b.stop();
 		}
+		// Stopped and started again while datagrams come in
+		b.startListening();
+		for (int i = 0; i < 500; i++) {
+			a.startListening();
+			for (int n = 0; n < 20; n++)
+				b.sendData("127.0.0.1", a.getListenPort(), Encoding.ASCII.GetBytes("flood"));
+			a.stop();
+		}
+		b.stop();
 	}
 }
