@@ -9,14 +9,16 @@ Public Class Client3ChannelContainer
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        _channels = New ArrayList
+        ' Synchronized, as ControlMover copies it on its own thread while the UI thread changes it.
+        _channels = ArrayList.Synchronized(New ArrayList)
     End Sub
     Private Sub ChannelClicked(ByVal ChannelName As String)
         RaiseEvent ChannelEntryClicked(ChannelName)
     End Sub
     ''' <summary>
-    ''' Setting Parent adds the row to this control's Controls collection. The row's Top is its
-    ''' index times the row height, so the third row (Count = 2) sits at Top 74.
+    ''' Setting Parent adds the row to this control's Controls collection. The row starts right
+    ''' below the last one, so a slide still pending for that row moves it too; with none, its Top
+    ''' is its index times the row height, so the third row (Count = 2) sits at Top 74.
     ''' </summary>
     Public Sub AddChannel(ByVal channelname As String, ByVal passworded As Boolean)
         'creates a new client 3 channel list object.
@@ -25,7 +27,8 @@ Public Class Client3ChannelContainer
         newCh.Parent = Me
         newCh.Left = 0
         newCh.Height = Client3ChannelContainer.CONTROL_HEIGHT_CONST
-        newCh.Top = _channels.Count * Client3ChannelContainer.CONTROL_HEIGHT_CONST
+        newCh.Top = 0
+        If _channels.Count > 0 Then newCh.Top = CType(_channels(_channels.Count - 1), client3ChannelListObject).Top + Client3ChannelContainer.CONTROL_HEIGHT_CONST
         newCh.Visible = True
         newCh.BorderStyle = _MyBorderStyle
         AddHandler newCh.onChannelClicked, AddressOf ChannelClicked
@@ -40,10 +43,9 @@ Public Class Client3ChannelContainer
         For Each ccle As client3ChannelListObject In _channels
             If ccle.ChannelName = channelName Then
                 ccle.Visible = False
-                ' Top is read before removal so the mover knows which rows sit below the gap.
-                Dim top As Integer = ccle.Top
                 _channels.Remove(ccle)
-                _ControlMovingThread = New System.Threading.Thread(Sub() ControlMover(top))
+                ccle.Dispose()
+                _ControlMovingThread = New System.Threading.Thread(AddressOf ControlMover)
                 _ControlMovingThread.IsBackground = True
                 _ControlMovingThread.Start()
                 Exit For
@@ -52,21 +54,27 @@ Public Class Client3ChannelContainer
     End Sub
     Private Sub U_Top(ByVal contr As client3ChannelListObject)
         ' Invoke runs the callback on the thread that owns the row, because ControlMover runs on a
-        ' background thread.
-        contr.Invoke(contr.OnTopUpdateCallback)
+        ' background thread. A row disposed meanwhile (removed, or its form closed) is not moved.
+        Try
+            contr.Invoke(contr.OnTopUpdateCallback)
+        Catch ex As InvalidOperationException
+        End Try
     End Sub
     ''' <summary>
     ''' This waits about 1 s (100 × 10 ms), then makes 37 passes, one per unit of row height, 7 ms
-    ''' apart. Each pass works on a copy of the list.
+    ''' apart. Each pass works on a copy of the list, and moves each row that is below its place
+    ''' (its index times the row height, in the scrolled view): the rows below the removed one, and
+    ''' a row added below them meanwhile. While two slides run, such a row gets the steps of both.
     ''' </summary>
-    Private Sub ControlMover(ByVal startTop As Integer)
+    Private Sub ControlMover()
         For i As Integer = 100 To 1 Step -1
             System.Threading.Thread.Sleep(10)
         Next
         Dim TimesToShift As Integer = CONTROL_HEIGHT_CONST
         While TimesToShift > 0
-            For Each ccle As client3ChannelListObject In _channels.ToArray
-                If ccle.Top >= startTop Then
+            Dim rows As Object() = _channels.ToArray
+            For Each ccle As client3ChannelListObject In rows
+                If ccle.Top - AutoScrollPosition.Y > Array.IndexOf(rows, ccle) * CONTROL_HEIGHT_CONST Then
                     U_Top(ccle)
                 End If
             Next

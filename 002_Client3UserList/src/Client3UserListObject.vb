@@ -63,7 +63,9 @@ Public Class Client3USerlistObject
             ' within one 6-second sleep.
             _ContinueThread = True
             _TimeUpdateCallback = AddressOf UpdateGamingTime
+            ' A thread started before this one ends at its next pass, and none keeps the process alive.
             _TimeUpdateThread = New System.Threading.Thread(AddressOf InvokeUpdateGamingTime)
+            _TimeUpdateThread.IsBackground = True
             _TimeUpdateThread.Start()
         Else
             _ContinueThread = False
@@ -89,10 +91,14 @@ Public Class Client3USerlistObject
         End If
     End Sub
     Private Sub InvokeUpdateGamingTime()
-        While _ContinueThread = True
+        While _ContinueThread = True AndAlso _TimeUpdateThread Is Threading.Thread.CurrentThread
             ' The label belongs to the UI thread, so the update is marshalled there every six
-            ' seconds.
-            Invoke(_TimeUpdateCallback)
+            ' seconds, until the row is disposed (removed, or its form closed).
+            Try
+                Invoke(_TimeUpdateCallback)
+            Catch ex As InvalidOperationException
+                Exit While
+            End Try
             Threading.Thread.Sleep(6000)
         End While
     End Sub

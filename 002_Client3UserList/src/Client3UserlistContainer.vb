@@ -55,15 +55,18 @@ Public Class Client3UserlistContainer
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
-        _UserControls = New ArrayList
+        ' Synchronized, as ControlMover copies it on its own thread while the UI thread changes it.
+        _UserControls = ArrayList.Synchronized(New ArrayList)
     End Sub
 
     '[Methods]
     Public Sub AddUser(ByVal UserName As String, ByVal UserRank As String, ByVal initialstatus As String)
         ' A name that is already listed is ignored, so each name appears in at most one row.
         If ContainsUser(UserName) = True Then Exit Sub
-        ' For example, with three rows already listed the new row starts at Top 111.
-        Dim StartTopValue As Integer = CONTROL_HEIGHT_CONST * _UserControls.Count
+        ' The new row starts right below the last one, so a slide still pending for that row moves
+        ' it too. For example, with three rows already listed and none sliding it starts at Top 111.
+        Dim StartTopValue As Integer = 0
+        If _UserControls.Count > 0 Then StartTopValue = CType(_UserControls(_UserControls.Count - 1), Client3USerlistObject).Top + CONTROL_HEIGHT_CONST
         ' The entry reads MyImageList and StatusList through this reference, so MyImageList must
         ' be set before the first AddUser.
         Dim uc As Client3USerlistObject = New Client3USerlistObject(Me, _UserControls.Count, UserName, UserRank)
@@ -87,7 +90,6 @@ Public Class Client3UserlistContainer
         DSDS()
     End Sub
     Public Sub RemoveUser(ByVal UserName As String)
-        Dim removeStartPosition As Integer
         Dim Contr As Client3USerlistObject
         ' This loops over a copy because the matching entry is removed from the list inside the
         ' loop.
@@ -95,12 +97,12 @@ Public Class Client3UserlistContainer
             Contr = CType(nc, Client3USerlistObject)
             If Contr.UserSN = UserName Then
                 Contr.Visible = False
-                ' Rows whose Top is at or below this value slide up into the gap.
-                removeStartPosition = Contr.Top
                 _UserControls.Remove(Contr)
+                ' This also ends its gaming timer, at the timer's next pass.
+                Contr.Dispose()
                 ' The wait and the slide run on a background thread so the UI thread stays
                 ' responsive, and the thread does not keep the process alive.
-                _ControlMovingThread = New Threading.Thread(Sub() ControlMover(removeStartPosition))
+                _ControlMovingThread = New Threading.Thread(AddressOf ControlMover)
                 _ControlMovingThread.IsBackground = True
                 _ControlMovingThread.Start()
                 Exit For
@@ -138,7 +140,7 @@ Public Class Client3UserlistContainer
         Next
         Return False
     End Function
-    Private Sub ControlMover(ByVal startTop As Integer)
+    Private Sub ControlMover()
         ' This waits about one second (100 × 10 ms) before any row moves.
         For w As Integer = 100 To 1 Step -1
             Threading.Thread.Sleep(10)
@@ -147,10 +149,12 @@ Public Class Client3UserlistContainer
         ' in about a quarter of a second.
         Dim i As Integer = CONTROL_HEIGHT_CONST
         Do Until i <= 0 ' Loop until all Controls are moved to the new position.
-            For Each uc As Client3USerlistObject In _UserControls.ToArray
-                ' A row that starts at startTop + 37 reaches startTop on the last step, so it
-                ' passes this test on every step.
-                If uc.Top >= startTop Then
+            Dim rows As Object() = _UserControls.ToArray
+            For Each uc As Client3USerlistObject In rows
+                ' A row below its place (its index times the row height, in the scrolled view)
+                ' moves: the rows below the removed one, and a row added below them meanwhile.
+                ' While two slides run, such a row gets the steps of both.
+                If uc.Top - AutoScrollPosition.Y > Array.IndexOf(rows, uc) * CONTROL_HEIGHT_CONST Then
                     U_Top(uc)
                 End If
             Next
@@ -160,8 +164,11 @@ Public Class Client3UserlistContainer
     End Sub
     Private Sub U_Top(ByVal contr As Client3USerlistObject)
         ' Invoke runs SetTop on the thread that owns the entry, and it waits until SetTop
-        ' finishes.
-        contr.Invoke(contr.OnTopUpdateCallback)
+        ' finishes. A row disposed meanwhile (removed, or its form closed) is not moved.
+        Try
+            contr.Invoke(contr.OnTopUpdateCallback)
+        Catch ex As InvalidOperationException
+        End Try
     End Sub
 
     '[ShiteCode]

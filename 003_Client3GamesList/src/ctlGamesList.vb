@@ -22,17 +22,18 @@ Public Class ctlGamesList
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        ' setup the games array to store the games
-        _GameObjects = New ArrayList
+        ' setup the games array to store the games, synchronized as the mover thread copies it
+        _GameObjects = ArrayList.Synchronized(New ArrayList)
     End Sub
 
     Public Sub AddGame(ByVal GameID As Integer, ByVal HostUserName As String, ByVal PlayerCount As Integer, ByVal hostuserRank As String) 'adds a game object to the control
         Dim TempGameObject As New GamesListObject(Me, _GameObjects.Count, GameID, PlayerCount, hostuserRank, HostUserName)
         AddHandler TempGameObject.HutPositionClicked, AddressOf HutSeatClicked
         AddHandler TempGameObject.GameOptionsButtonClicked, AddressOf GameOptionsEvent
-        ' Rows are 73 pixels apart by list index. For example, the third game goes at 146. This
-        ' assumes list order matches top-to-bottom order.
-        Dim rows As Integer = (73 * _GameObjects.Count)
+        ' Each game goes 73 pixels below the last one, so a slide still pending for that game moves
+        ' it too. For example, the third game goes at 146 when none is sliding.
+        Dim rows As Integer = 0
+        If _GameObjects.Count > 0 Then rows = CType(_GameObjects(_GameObjects.Count - 1), GamesListObject).Top + 73
 
         With TempGameObject
             .Parent = Me
@@ -81,18 +82,17 @@ Public Class ctlGamesList
     Public Sub RemoveGame(ByVal GameID As Integer) 'removes a game from the array
         Dim ggame As GamesListObject
 
-        Dim toppos As Integer = 0 'This var allows the ctlGamesList to find the top position of the removed control and send it to the move on top procedure
         ' Iterates a copy because the matching game is removed from the list inside the loop.
         For Each ggame In _GameObjects.ToArray()
             If ggame.MyGameID = GameID Then
 
                 ggame.Visible = False
-                toppos = ggame.Top
 
                 _GameObjects.Remove(ggame)
+                ggame.Dispose()
                 ' Each removal starts its own mover thread, and the field keeps only the newest
                 ' one.
-                _ControlMovingThread = New System.Threading.Thread(Sub() ControlMover(toppos))
+                _ControlMovingThread = New System.Threading.Thread(AddressOf ControlMover)
                 _ControlMovingThread.IsBackground = True
                 _ControlMovingThread.Start()
 
@@ -144,7 +144,7 @@ Public Class ctlGamesList
     End Sub
 
     ''------------------------Control Animator (Move all the games up when one leaves)----------------''
-    Private Sub ControlMover(ByVal starttop As Integer)
+    Private Sub ControlMover()
         Dim temp As Integer
         Dim waitSteps As Integer
         ' wait for the player to see the last second of animation
@@ -157,16 +157,19 @@ Public Class ctlGamesList
         ' move the controls below the removed one up, one step every 7 milliseconds
         temp = 73
         Dim gGame As GamesListObject
+        Dim games As Object()
         ' Runs 73 steps, the same as the 73-pixel row height used in AddGame, so the step count
         ' and row height must change together.
         While temp > 0
             ' A fresh snapshot is taken on every step, so games added or removed on the UI thread
             ' between steps are picked up.
-            For Each gGame In _GameObjects.ToArray()
+            games = _GameObjects.ToArray()
+            For Each gGame In games
 
-                ' The removed game is already out of the list, so only the games that were at or
-                ' below its old top move.
-                If gGame.Top >= starttop Then
+                ' A game below its place (its index times 73, in the scrolled view) moves: the
+                ' games below the removed one, and a game added below them meanwhile. While two
+                ' slides run, such a game gets the steps of both.
+                If gGame.Top - AutoScrollPosition.Y > Array.IndexOf(games, gGame) * 73 Then
                     U_Top(gGame)
                 End If
 
@@ -179,8 +182,11 @@ Public Class ctlGamesList
 
     Private Sub U_Top(ByVal contr As GamesListObject)
         ' This runs on a background thread, so each move is marshalled to the thread that owns the
-        ' game's handle.
-        contr.Invoke(contr.OnTopUpdateCallback)
+        ' game's handle. A game disposed meanwhile (removed, or its form closed) is not moved.
+        Try
+            contr.Invoke(contr.OnTopUpdateCallback)
+        Catch ex As InvalidOperationException
+        End Try
     End Sub
 
     Public Delegate Sub UpdateTopDelegate()

@@ -48,6 +48,35 @@ Public Class ChannelListTests
     End Sub
 
     <Fact>
+    Public Sub ChannelsAddedOrRemovedDuringTheSlideEndInTheirRows()
+        For Each name As String In {"A", "B", "C", "D"}
+            list.AddChannel(name, False)
+        Next
+        list.RemoveChannel("B")
+        list.AddChannel("E", False)
+        list.RemoveChannel("C")
+        Pump(2000)
+        Assert.Equal({0, 37, 74}, {Row("A").Top, Row("D").Top, Row("E").Top})
+        list.RemoveChannel("E")
+        list.AddChannel("F", False)
+        Pump(2000)
+        Assert.Equal(74, Row("F").Top)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheFormDuringASlideLeavesTheProgramRunning()
+        RunsToTheEnd("channels")
+    End Sub
+
+    Friend Sub CloseTheFormDuringASlide()
+        For Each name As String In {"A", "B", "C"}
+            list.AddChannel(name, False)
+        Next
+        list.RemoveChannel("A")
+        form.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub RemoveChannelRemovesOnlyTheFirstRowOfARepeatedName()
         list.AddChannel("Twin", False)
         list.AddChannel("Twin", True)

@@ -106,4 +106,33 @@ Public Class GamesListTests
         Assert.Equal(0, Tile(1).Top)
         Assert.Equal(73, Tile(3).Top)
     End Sub
+
+    <Fact>
+    Public Sub GamesAddedOrRemovedDuringTheSlideEndInTheirRows()
+        For id As Integer = 1 To 4
+            list.AddGame(id, "host" & id, 1, "admin")
+        Next
+        list.RemoveGame(2)
+        list.AddGame(5, "host5", 1, "admin")
+        list.RemoveGame(3)
+        Pump(2500)
+        Assert.Equal({0, 73, 146}, {Tile(1).Top, Tile(4).Top, Tile(5).Top})
+        list.RemoveGame(5)
+        list.AddGame(6, "host6", 1, "admin")
+        Pump(2000)
+        Assert.Equal(146, Tile(6).Top)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheFormDuringASlideLeavesTheProgramRunning()
+        RunsToTheEnd("games")
+    End Sub
+
+    Friend Sub CloseTheFormDuringASlide()
+        For id As Integer = 1 To 3
+            list.AddGame(id, "host" & id, 1, "admin")
+        Next
+        list.RemoveGame(1)
+        form.Dispose()
+    End Sub
 End Class

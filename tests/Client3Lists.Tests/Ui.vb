@@ -23,6 +23,20 @@ Module Ui
         End While
     End Sub
 
+    ''' <summary>
+    ''' Runs one of Program's scenarios in a program of its own, which ends with an error where a
+    ''' thread ends with an exception; the test host would keep running.
+    ''' </summary>
+    Sub RunsToTheEnd(ByVal scenario As String)
+        Dim exe As String = New Uri(GetType(Ui).Assembly.CodeBase).LocalPath
+        Dim start As New ProcessStartInfo("mono", """" & exe & """ " & scenario) With {.UseShellExecute = False, .RedirectStandardError = True}
+        Using program As Process = Process.Start(start)
+            Dim errors As String = program.StandardError.ReadToEnd()
+            Assert.True(program.WaitForExit(60000), "still running after 60 s")
+            Assert.True(program.ExitCode = 0, "exit code " & program.ExitCode & ": " & errors)
+        End Using
+    End Sub
+
     ''' <summary>Calls a control's protected OnXxx method, the way a real mouse event reaches it.</summary>
     Sub Raise(ByVal ctl As Control, ByVal onMethod As String, ByVal e As EventArgs)
         ctl.GetType().GetMethod(onMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {e})

@@ -82,6 +82,49 @@ Public Class UserListTests
     End Sub
 
     <Fact>
+    Public Sub UsersAddedOrRemovedDuringTheSlideEndInTheirRows()
+        For Each name As String In {"a", "b", "c", "d"}
+            list.AddUser(name, "member", "")
+        Next
+        list.RemoveUser("b")
+        list.AddUser("e", "member", "")
+        list.RemoveUser("c")
+        Pump(2000)
+        Assert.Equal({0, 37, 74}, {Row("a").Top, Row("d").Top, Row("e").Top})
+        list.RemoveUser("e")
+        list.AddUser("f", "member", "")
+        Pump(2000)
+        Assert.Equal(74, Row("f").Top)
+    End Sub
+
+    <Fact>
+    Public Sub RemoveUserDisposesTheRowAndEndsItsGamingTimer()
+        list.AddUser("ann", "admin", "")
+        list.SetUserGaming("ann", True, DateTime.Now)
+        Pump(200)
+        Dim removed As Client3USerlistObject = Row("ann")
+        Dim timer As Threading.Thread = CType(GetType(Client3USerlistObject).GetField("_TimeUpdateThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(removed), Threading.Thread)
+        list.RemoveUser("ann")
+        Assert.True(removed.IsDisposed)
+        Assert.True(timer.Join(7000))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheFormDuringASlideOrWhileGamingLeavesTheProgramRunning()
+        RunsToTheEnd("users")
+    End Sub
+
+    Friend Sub CloseTheFormDuringASlideAndWhileGaming()
+        For Each name As String In {"ann", "bob", "cy"}
+            list.AddUser(name, "member", "")
+        Next
+        list.SetUserGaming("cy", True, DateTime.Now)
+        Pump(200)
+        list.RemoveUser("ann")
+        form.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub RightButtonRaisesUserEntryClickedAndDoubleClickUserEntryDoubleClicked()
         Dim seen As New List(Of String)
         AddHandler list.UserEntryClicked, Sub(name, at) seen.Add("click " & name & " " & at.Y)
