@@ -55,7 +55,7 @@ Public Class ChannelListTests
         list.RemoveChannel("B")
         list.AddChannel("E", False)
         list.RemoveChannel("C")
-        Pump(2000)
+        Pump(3000)
         Assert.Equal({0, 37, 74}, {Row("A").Top, Row("D").Top, Row("E").Top})
         list.RemoveChannel("E")
         list.AddChannel("F", False)

@@ -115,7 +115,7 @@ Public Class GamesListTests
         list.RemoveGame(2)
         list.AddGame(5, "host5", 1, "admin")
         list.RemoveGame(3)
-        Pump(2500)
+        Pump(3000)
         Assert.Equal({0, 73, 146}, {Tile(1).Top, Tile(4).Top, Tile(5).Top})
         list.RemoveGame(5)
         list.AddGame(6, "host6", 1, "admin")

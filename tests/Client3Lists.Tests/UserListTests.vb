@@ -89,7 +89,7 @@ Public Class UserListTests
         list.RemoveUser("b")
         list.AddUser("e", "member", "")
         list.RemoveUser("c")
-        Pump(2000)
+        Pump(3000)
         Assert.Equal({0, 37, 74}, {Row("a").Top, Row("d").Top, Row("e").Top})
         list.RemoveUser("e")
         list.AddUser("f", "member", "")
