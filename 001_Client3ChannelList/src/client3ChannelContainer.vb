@@ -27,8 +27,9 @@ Public Class Client3ChannelContainer
         newCh.Parent = Me
         newCh.Left = 0
         newCh.Height = Client3ChannelContainer.CONTROL_HEIGHT_CONST
-        newCh.Top = 0
-        If _channels.Count > 0 Then newCh.Top = CType(_channels(_channels.Count - 1), client3ChannelListObject).Top + Client3ChannelContainer.CONTROL_HEIGHT_CONST
+        Dim top As Integer = 0
+        If _channels.Count > 0 Then top = CType(_channels(_channels.Count - 1), client3ChannelListObject).Top + Client3ChannelContainer.CONTROL_HEIGHT_CONST
+        newCh.Top = top
         newCh.Visible = True
         newCh.BorderStyle = _MyBorderStyle
         AddHandler newCh.onChannelClicked, AddressOf ChannelClicked
