@@ -36,7 +36,7 @@ Public Class Client3ChannelContainer
         _channels.Add(newCh)
         ' Widths are recomputed after every add because a new row can make the vertical scroll bar
         ' appear.
-        DSDS()
+        FitRowWidths()
     End Sub
     Public Sub RemoveChannel(ByVal channelName As String)
         ' Exit For is required: removing from the ArrayList during For Each would fail on the next
@@ -94,7 +94,7 @@ Public Class Client3ChannelContainer
     ''' <summary>
     ''' With a visible scroll bar, 20 is left for it, so a width of 150 gives 130 rather than 148.
     ''' </summary>
-    Private Sub DSDS()
+    Private Sub FitRowWidths()
         For Each ccle As client3ChannelListObject In _channels
             If Me.VerticalScroll.Visible Then
                 ccle.Width = Me.Width - 20

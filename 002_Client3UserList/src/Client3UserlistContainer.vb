@@ -87,7 +87,7 @@ Public Class Client3UserlistContainer
         _UserControls.Add(uc)
 
         'Check for the vscrollbar
-        DSDS()
+        FitRowWidths()
     End Sub
     Public Sub RemoveUser(ByVal UserName As String)
         Dim Contr As Client3USerlistObject
@@ -109,7 +109,7 @@ Public Class Client3UserlistContainer
             End If
         Next
         'Check for the vscrollbar
-        DSDS()
+        FitRowWidths()
     End Sub
     Public Sub SetUserStatus(ByVal Username As String, ByVal Status As String)
         Dim Contr As Client3USerlistObject
@@ -172,7 +172,7 @@ Public Class Client3UserlistContainer
     End Sub
 
     '[ShiteCode]
-    Private Sub DSDS()
+    Private Sub FitRowWidths()
         For Each contro As Client3USerlistObject In _UserControls.ToArray
             ' This leaves 20 pixels for the vertical scrollbar when it is shown, and 2 pixels
             ' otherwise.

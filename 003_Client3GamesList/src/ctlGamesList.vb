@@ -45,7 +45,7 @@ Public Class ctlGamesList
             .SetMapName("")
         End With
         _GameObjects.Add(TempGameObject)
-        DSDS()
+        FitRowWidths()
     End Sub
 
     Public Sub SetGameOptionsVisible(ByVal GameID As Integer, ByVal IsVisible As Boolean)
@@ -100,7 +100,7 @@ Public Class ctlGamesList
             End If
         Next
         ' This runs at once, before the slide finishes, so the scroll bar state may still change.
-        DSDS()
+        FitRowWidths()
     End Sub
 
     Public Sub RemoveGameSeat(ByVal GameID As Integer, ByVal GameSeat As Integer) 'removes a player seat from a game
@@ -191,7 +191,7 @@ Public Class ctlGamesList
 
     Public Delegate Sub UpdateTopDelegate()
 
-    Private Sub DSDS() ' fits the games' width beside the scroll bar
+    Private Sub FitRowWidths() ' fits the games' width beside the scroll bar
         Dim gGame As GamesListObject
         For Each gGame In _GameObjects
             ' Leaves room for the vertical scroll bar when it shows.
