@@ -53,7 +53,7 @@ Public Class Client3ChannelContainer
             End If
         Next
     End Sub
-    Private Sub U_Top(ByVal contr As client3ChannelListObject)
+    Private Sub UpdateTop(ByVal contr As client3ChannelListObject)
         ' Invoke runs the callback on the thread that owns the row, because ControlMover runs on a
         ' background thread. A row disposed meanwhile (removed, or its form closed) is not moved.
         Try
@@ -76,7 +76,7 @@ Public Class Client3ChannelContainer
             Dim rows As Object() = _channels.ToArray
             For Each ccle As client3ChannelListObject In rows
                 If ccle.Top - AutoScrollPosition.Y > Array.IndexOf(rows, ccle) * CONTROL_HEIGHT_CONST Then
-                    U_Top(ccle)
+                    UpdateTop(ccle)
                 End If
             Next
             TimesToShift -= 1

@@ -155,14 +155,14 @@ Public Class Client3UserlistContainer
                 ' moves: the rows below the removed one, and a row added below them meanwhile.
                 ' While two slides run, such a row gets the steps of both.
                 If uc.Top - AutoScrollPosition.Y > Array.IndexOf(rows, uc) * CONTROL_HEIGHT_CONST Then
-                    U_Top(uc)
+                    UpdateTop(uc)
                 End If
             Next
             i -= 1
             Threading.Thread.Sleep(7)
         Loop
     End Sub
-    Private Sub U_Top(ByVal contr As Client3USerlistObject)
+    Private Sub UpdateTop(ByVal contr As Client3USerlistObject)
         ' Invoke runs SetTop on the thread that owns the entry, and it waits until SetTop
         ' finishes. A row disposed meanwhile (removed, or its form closed) is not moved.
         Try

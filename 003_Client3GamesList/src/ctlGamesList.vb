@@ -170,7 +170,7 @@ Public Class ctlGamesList
                 ' games below the removed one, and a game added below them meanwhile. While two
                 ' slides run, such a game gets the steps of both.
                 If gGame.Top - AutoScrollPosition.Y > Array.IndexOf(games, gGame) * 73 Then
-                    U_Top(gGame)
+                    UpdateTop(gGame)
                 End If
 
             Next
@@ -180,7 +180,7 @@ Public Class ctlGamesList
 
     End Sub
 
-    Private Sub U_Top(ByVal contr As GamesListObject)
+    Private Sub UpdateTop(ByVal contr As GamesListObject)
         ' This runs on a background thread, so each move is marshalled to the thread that owns the
         ' game's handle. A game disposed meanwhile (removed, or its form closed) is not moved.
         Try
