@@ -54,7 +54,7 @@ Public Class client3ChannelListObject
     ''' A double-click on the name label does not reach the row's own DoubleClick handler, so it
     ''' raises the event here too.
     ''' </summary>
-    Private Sub lblChanName_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblChanName.MouseDoubleClick
+    Private Sub lblChanName_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblChanName.MouseDoubleClick
         RaiseEvent onChannelClicked(_ChannelName)
     End Sub
     Private Sub client3ChannelListObject_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.DoubleClick

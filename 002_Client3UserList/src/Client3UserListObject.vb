@@ -112,19 +112,19 @@ Public Class Client3USerlistObject
     End Sub
 
     '[Events]
-    Private Sub lblUserName_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblUserName.MouseDoubleClick
+    Private Sub lblUserName_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblUserName.MouseDoubleClick
         ' This handler is bound to MouseDoubleClick, so on the name label only a right-button
         ' double-click raises UserItemClicked.
         If e.Button = Windows.Forms.MouseButtons.Right Then
             RaiseEvent UserItemClicked(_username, Me)
         End If
     End Sub
-    Private Sub PB_UserRank_Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PB_UserRank.MouseDown
+    Private Sub PB_UserRank_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PB_UserRank.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
             RaiseEvent UserItemClicked(_username, Me)
         End If
     End Sub
-    Private Sub Client3USerlistd(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub Client3USerlistObject_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
             RaiseEvent UserItemClicked(_username, Me)
         End If
