@@ -61,10 +61,10 @@ Public Class client3ChannelListObject
         RaiseEvent onChannelClicked(_ChannelName)
     End Sub
     Private Sub client3ChannelListObject_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
-        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(203, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(239, Byte), Integer))
+        Me.BackColor = System.Drawing.Color.FromArgb(203, 220, 239)
     End Sub
     Private Sub client3ChannelListObject_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
         ' This restores the BackColor set in the designer.
-        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(153, Byte), Integer), CType(CType(180, Byte), Integer), CType(CType(209, Byte), Integer))
+        Me.BackColor = System.Drawing.Color.FromArgb(153, 180, 209)
     End Sub
 End Class
