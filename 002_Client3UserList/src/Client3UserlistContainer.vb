@@ -90,11 +90,9 @@ Public Class Client3UserlistContainer
         FitRowWidths()
     End Sub
     Public Sub RemoveUser(ByVal UserName As String)
-        Dim Contr As Client3USerlistObject
         ' This loops over a copy because the matching entry is removed from the list inside the
         ' loop.
-        For Each nc As Object In _UserControls.ToArray
-            Contr = CType(nc, Client3USerlistObject)
+        For Each Contr As Client3USerlistObject In _UserControls.ToArray
             If Contr.UserSN = UserName Then
                 Contr.Visible = False
                 _UserControls.Remove(Contr)
@@ -112,10 +110,8 @@ Public Class Client3UserlistContainer
         FitRowWidths()
     End Sub
     Public Sub SetUserStatus(ByVal Username As String, ByVal Status As String)
-        Dim Contr As Client3USerlistObject
         ' A name that is not listed is ignored, and only the first match is updated.
-        For Each nc As Object In _UserControls.ToArray
-            Contr = CType(nc, Client3USerlistObject)
+        For Each Contr As Client3USerlistObject In _UserControls.ToArray
             If Contr.UserSN = Username Then
                 Contr.SetStatus(Status)
                 Exit For
@@ -123,9 +119,7 @@ Public Class Client3UserlistContainer
         Next
     End Sub
     Public Sub SetUserGaming(ByVal Username As String, ByVal gaming As Boolean, ByVal StartedTime As DateTime)
-        Dim Contr As Client3USerlistObject
-        For Each nc As Object In _UserControls.ToArray
-            Contr = CType(nc, Client3USerlistObject)
+        For Each Contr As Client3USerlistObject In _UserControls.ToArray
             If Contr.UserSN = Username Then
                 Contr.SetGaming(gaming, StartedTime)
                 Exit For
