@@ -32,13 +32,13 @@ Public Class ctlGamesList
         AddHandler TempGameObject.GameOptionsButtonClicked, AddressOf GameOptionsEvent
         ' Each game goes 73 pixels below the last one, so a slide still pending for that game moves
         ' it too. For example, the third game goes at 146 when none is sliding.
-        Dim rows As Integer = 0
-        If _GameObjects.Count > 0 Then rows = CType(_GameObjects(_GameObjects.Count - 1), GamesListObject).Top + 73
+        Dim newTop As Integer = 0
+        If _GameObjects.Count > 0 Then newTop = CType(_GameObjects(_GameObjects.Count - 1), GamesListObject).Top + 73
 
         With TempGameObject
             .Parent = Me
             .Left = 0
-            .Top = rows
+            .Top = newTop
 
             .BringToFront()
             .Visible = True
@@ -145,7 +145,7 @@ Public Class ctlGamesList
 
     ''------------------------Control Animator (Move all the games up when one leaves)----------------''
     Private Sub ControlMover()
-        Dim temp As Integer
+        Dim stepsLeft As Integer
         Dim waitSteps As Integer
         ' wait for the player to see the last second of animation
         waitSteps = 100
@@ -155,12 +155,12 @@ Public Class ctlGamesList
             waitSteps -= 1
         End While
         ' move the controls below the removed one up, one step every 7 milliseconds
-        temp = 73
+        stepsLeft = 73
         Dim gGame As GamesListObject
         Dim games As Object()
         ' Runs 73 steps, the same as the 73-pixel row height used in AddGame, so the step count
         ' and row height must change together.
-        While temp > 0
+        While stepsLeft > 0
             ' A fresh snapshot is taken on every step, so games added or removed on the UI thread
             ' between steps are picked up.
             games = _GameObjects.ToArray()
@@ -174,7 +174,7 @@ Public Class ctlGamesList
                 End If
 
             Next
-            temp -= 1
+            stepsLeft -= 1
             System.Threading.Thread.Sleep(7)
         End While
 
