@@ -21,7 +21,7 @@ public class SSClient {
 	public delegate void OnStateChangeDelegate(SSClient source, CONNECT_STATE newstate);
 
 	private TcpClient client;
-	private SslStream Sl;
+	private SslStream sslStream;
 
 	private String host;
 	private int port;
@@ -116,13 +116,13 @@ public class SSClient {
 			this.client = client;
 			
 			if (sslconnection) {
-				Sl = new SslStream(client.GetStream(), false, new RemoteCertificateValidationCallback(VerifyClientCertificate));
+				sslStream = new SslStream(client.GetStream(), false, new RemoteCertificateValidationCallback(VerifyClientCertificate));
 				System.Reflection.Assembly execAssembly = System.Reflection.Assembly.GetExecutingAssembly();
 				String exec_path_name = Path.GetDirectoryName(execAssembly.Location);
 				
 				var cert = new System.Security.Cryptography.X509Certificates.X509Certificate2(Path.Combine(exec_path_name, "sskey.pfx"), "<pfx-password>");
 				
-				Sl.AuthenticateAsServer(cert, false, System.Security.Authentication.SslProtocols.Tls12, true);
+				sslStream.AuthenticateAsServer(cert, false, System.Security.Authentication.SslProtocols.Tls12, true);
 			}
 			setState(CONNECT_STATE.CS_Connected);
 			beginSendingAndReceiving();
@@ -158,8 +158,8 @@ public class SSClient {
 		if (client.Connected) {
 			if (sslconnection) {
 				try {
-					Sl = new SslStream(client.GetStream(), false, new RemoteCertificateValidationCallback(VerifyClientCertificate));
-					Sl.AuthenticateAsClient(host);
+					sslStream = new SslStream(client.GetStream(), false, new RemoteCertificateValidationCallback(VerifyClientCertificate));
+					sslStream.AuthenticateAsClient(host);
 				} catch (Exception e) {
 					client.Close();
 					throwError(SS_ERROR.SSE_ConnectionFailed, e.Message);
@@ -208,8 +208,8 @@ public class SSClient {
 						if (!sslconnection) {
 							client.Client.Send(data);
 						} else {
-							if (Sl.CanWrite)
-								Sl.Write(data);
+							if (sslStream.CanWrite)
+								sslStream.Write(data);
 						}
 					}
 				}
@@ -243,7 +243,7 @@ public class SSClient {
 			if (!sslconnection)
 				read = new BinaryReader(client.GetStream());
 			else
-				read = new BinaryReader(Sl);
+				read = new BinaryReader(sslStream);
 
 			while (client.Connected) {
 				int av = client.Available;
@@ -260,8 +260,8 @@ public class SSClient {
 						
 						readbytes = client.Client.Receive(buffer, 1024, SocketFlags.None);
 					} else {
-						if (Sl.CanRead) {
-							readbytes = Sl.Read(buffer, 0, 1024);
+						if (sslStream.CanRead) {
+							readbytes = sslStream.Read(buffer, 0, 1024);
 						}
 					}
 
