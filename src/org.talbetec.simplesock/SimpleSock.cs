@@ -246,8 +246,6 @@ public class SSClient {
 				read = new BinaryReader(sslStream);
 
 			while (client.Connected) {
-				int av = client.Available;
-
 				byte[] buffer = new byte[1024];
 				try {
 					int readbytes = 0;
